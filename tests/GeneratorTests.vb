@@ -127,6 +127,11 @@ Public Class GeneratorTests
         Assert.Contains(open & "EdmScalarPropertyAttribute()" & close, fax)
         Assert.Equal(2, code.Split({"DataMemberAttribute()"}, StringSplitOptions.None).Length - 1)
         Assert.Equal({"33/100", "66/100", "100/100"}, sink.Steps)
+
+        ' Attributes on one line: only DataMember and the marker go, the mapping attribute stays.
+        Dim languageOption = If(language = "vb", System.Data.Entity.Design.LanguageOption.GenerateVBCode, System.Data.Entity.Design.LanguageOption.GenerateCSharpCode)
+        Dim oneLine As String = open & "EdmScalarPropertyAttribute(), DataMemberAttribute(), GenerationControlRemoveDataMemberAttribute()" & close & Environment.NewLine & "Fax"
+        Assert.Equal(open & "EdmScalarPropertyAttribute()" & close & Environment.NewLine & "Fax" & Environment.NewLine, New SpecificAttributeGenerator().AlterStream(oneLine, languageOption))
     End Sub
 
     <Fact>

@@ -20,6 +20,7 @@ Public Class SpecificAttributeGenerator
   Private Const InstructionsEdmxAttributeName As String = "http://alvelia.com/edmx/Annotations:Instructions"
   Private Const InstructionNoDataMember As String = "NoDataMemberAttribute"
   Private Const DataMemberAttributeName As String = "DataMemberAttribute()"
+  Private Const DataMemberPattern As String = "[\w.]*DataMemberAttribute\(\)"
 
   Protected Overrides Sub AttachHandlers(classGenerator As EntityClassGenerator)
     AddHandler classGenerator.OnTypeGenerated, AddressOf OnTypeGenerated
@@ -75,11 +76,14 @@ Public Class SpecificAttributeGenerator
         If hasDataMemberAttibute Then
           Dim tempList As New List(Of String)
           For Each item In tempStrings
-            ' Substring match, so any buffered line containing "DataMemberAttribute()" is
-            ' dropped when the marker is present.
+            ' Substring match, so any buffered line holding only "DataMemberAttribute()" attributes
+            ' (the marker among them) is dropped when the marker is present; from a line shared
+            ' with other attributes only those attributes and one separator each are taken out.
             If item.Contains(DataMemberAttributeName) Then
               If Not removeAttribute Then
                 tempList.Add(item)
+              ElseIf Text.RegularExpressions.Regex.Replace(item, DataMemberPattern, "").Any(AddressOf Char.IsLetterOrDigit) Then
+                tempList.Add(Text.RegularExpressions.Regex.Replace(item, DataMemberPattern & ", *|, *" & DataMemberPattern, ""))
               End If
             Else
               tempList.Add(item)
