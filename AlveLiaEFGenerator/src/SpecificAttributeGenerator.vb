@@ -37,16 +37,16 @@ Public Class SpecificAttributeGenerator
   End Sub
 
   Private Function NoDataMember(item As MetadataItem) As IList(Of CodeDom.CodeAttributeDeclaration)
-    Dim hasAttribute As New List(Of CodeDom.CodeAttributeDeclaration)
+    Dim attributes As New List(Of CodeDom.CodeAttributeDeclaration)
     If item IsNot Nothing Then
       ' Matches on the annotation's string value; any number of matching annotations still adds
       ' only one marker.
       Dim instruction = item.MetadataProperties.Where(Function(prop) prop.Name = InstructionsEdmxAttributeName AndAlso prop.Value IsNot Nothing AndAlso prop.Value.ToString = InstructionNoDataMember)
       If instruction.Count > 0 Then
-        hasAttribute.Add(GetNewClrAttribute(RemoveDataMemberClrAttributeName))
+        attributes.Add(GetNewClrAttribute(RemoveDataMemberClrAttributeName))
       End If
     End If
-    Return hasAttribute
+    Return attributes
   End Function
 
   Public Overrides Function AlterStream(code As String, language As LanguageOption) As String
@@ -58,7 +58,7 @@ Public Class SpecificAttributeGenerator
     Dim CloseBrackets As String = If(language = LanguageOption.GenerateCSharpCode, "]", ">")
     Dim currentLine = sr.ReadLine
     Dim tempStrings As New List(Of String)
-    Dim hasDataMemberAttibute As Boolean = False
+    Dim hasBufferedAttributes As Boolean = False
     Dim removeAttribute As Boolean = False
     Dim inMultiLine As Boolean = False
     Do Until currentLine Is Nothing
@@ -66,14 +66,14 @@ Public Class SpecificAttributeGenerator
       ' In VB a line ending in " _" with no closing bracket continues the block onto the next
       ' line.
       If currentLine.Trim.StartsWith(OpenBrackets) Or inMultiLine Then
-        hasDataMemberAttibute = True
+        hasBufferedAttributes = True
         inMultiLine = language = LanguageOption.GenerateVBCode AndAlso Not currentLine.Contains(CloseBrackets) AndAlso currentLine.Trim.EndsWith(" _")
         tempStrings.Add(currentLine)
         If currentLine.Contains(RemoveDataMemberClrAttributeName) Then
           removeAttribute = True
         End If
       Else
-        If hasDataMemberAttibute Then
+        If hasBufferedAttributes Then
           Dim tempList As New List(Of String)
           For Each item In tempStrings
             ' Substring match, so any buffered line holding only "DataMemberAttribute()" attributes
@@ -91,24 +91,24 @@ Public Class SpecificAttributeGenerator
           Next
           ' Brackets are repaired only when a line was actually dropped.
           Dim hasFilteredAttribute = tempStrings.Count <> tempList.Count
-          For Each Str In tempList
+          For Each attributeLine In tempList
             If hasFilteredAttribute Then
               ' The dropped line held the opening bracket, so the new first line gets it,
               ' keeping its indentation.
-              If Str = tempList.First AndAlso Not Str.TrimStart.StartsWith(OpenBrackets) Then
-                Dim whitespace = GetStartingWhitespace(Str)
-                Str = whitespace & OpenBrackets & Str.TrimStart
+              If attributeLine = tempList.First AndAlso Not attributeLine.TrimStart.StartsWith(OpenBrackets) Then
+                Dim whitespace = GetStartingWhitespace(attributeLine)
+                attributeLine = whitespace & OpenBrackets & attributeLine.TrimStart
               End If
               ' Replaces the last ", " with the closing bracket, e.g. "Foo(), _" becomes "Foo()>
               ' _".
-              If Str = tempList.Last AndAlso Not Str.Contains(CloseBrackets) Then ' trim , or add if we need 
-                Dim index = Str.LastIndexOf(", ")
-                Str = Str.Substring(0, index) & CloseBrackets & Str.Substring(index + 1)
+              If attributeLine = tempList.Last AndAlso Not attributeLine.Contains(CloseBrackets) Then ' trim , or add if we need 
+                Dim index = attributeLine.LastIndexOf(", ")
+                attributeLine = attributeLine.Substring(0, index) & CloseBrackets & attributeLine.Substring(index + 1)
               End If
             End If
-            result.AppendLine(Str)
+            result.AppendLine(attributeLine)
           Next
-          hasDataMemberAttibute = False
+          hasBufferedAttributes = False
           removeAttribute = False
           tempStrings.Clear()
         End If
