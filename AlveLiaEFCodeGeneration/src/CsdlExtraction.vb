@@ -16,6 +16,6 @@ Public Class CsdlExtraction
             Return Nothing
         End If
 
-        Return (From e In doc.Elements(XName.[Get]("Edmx", "http://schemas.microsoft.com/ado/2007/06/edmx")).Elements(XName.[Get]("Runtime", "http://schemas.microsoft.com/ado/2007/06/edmx")).Elements(XName.[Get]("ConceptualModels", "http://schemas.microsoft.com/ado/2007/06/edmx")).Elements(XName.[Get]("Schema", "http://schemas.microsoft.com/ado/2006/04/edm"))).FirstOrDefault()
+        Return doc.Elements(XName.Get("Edmx", "http://schemas.microsoft.com/ado/2007/06/edmx")).Elements(XName.Get("Runtime", "http://schemas.microsoft.com/ado/2007/06/edmx")).Elements(XName.Get("ConceptualModels", "http://schemas.microsoft.com/ado/2007/06/edmx")).Elements(XName.Get("Schema", "http://schemas.microsoft.com/ado/2006/04/edm")).FirstOrDefault()
     End Function
 End Class
