@@ -54,7 +54,7 @@ Namespace My
     Friend Module MySettingsProperty
         
         <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
-        Friend ReadOnly Property MySettings() As Global.AlveLia.EFGenerator.My.MySettings
+        Friend ReadOnly Property Settings() As Global.AlveLia.EFGenerator.My.MySettings
             Get
                 Return Global.AlveLia.EFGenerator.My.MySettings.Default
             End Get
